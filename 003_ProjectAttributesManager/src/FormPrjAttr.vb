@@ -167,7 +167,7 @@ Public Class FormPrjAttr
         FormWait.Label2.Refresh()
         Call IsUserDRAMELOR()
 
-        'Edit forms according to user DRAMELOR/User
+        'Edit forms according to user D2C/User
         sTmp = CyreraReadXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "HideName")
         If sTmp = "" Or sTmp = "..." Then
             sTmp = "False"
@@ -318,7 +318,7 @@ Public Class FormPrjAttr
         DataGridView1.Columns("ColEdit").HeaderText = CyreraReadXml(sTradLang, "MENU__EDIT")
 
         CheckBoxUserDRAMELOR.Text = CyreraReadXml(sTradLang, "MENU__USERD2C")
-        If sUserDRAMELOR = "DRAMELOR" Then
+        If sUserD2C = "D2C" Then
             CheckBoxUserDRAMELOR.Checked = True
             CheckBoxUserDRAMELOR.CheckState = CheckState.Checked
         Else
@@ -336,7 +336,7 @@ Public Class FormPrjAttr
                 PictureBoxPAM.BackgroundImage = tmpImage
                 PictureBoxPAM.Width = tmpImage.Width
                 ' A customised setup always works on the User data set and hides that choice.
-                sUserDRAMELOR = "User"
+                sUserD2C = "User"
                 CheckBoxUserDRAMELOR.Checked = False
                 CheckBoxUserDRAMELOR.CheckState = CheckState.Unchecked
                 CheckBoxUserDRAMELOR.Visible = False
@@ -400,7 +400,7 @@ Public Class FormPrjAttr
                 ' All four value arrays start from row 1 of tsAttributes. A failure is shown, and
                 ' the line is still built.
                 tsAttribValue(iI) = tsAttributes(1, iI)
-                tsDRAMELORAttribValue(iI) = tsAttribValue(iI)
+                tsD2CAttribValue(iI) = tsAttribValue(iI)
                 tsUserAttribValue(iI) = tsAttribValue(iI)
                 tsInitAttribValue(iI) = tsAttribValue(iI)
             Catch ex As Exception
@@ -759,9 +759,9 @@ Public Class FormPrjAttr
         MyComboBoxValue(iTag).Items.Clear()
         MyComboBoxValue(iTag).Text = ""
         Dim sName As String
-        ' The list file is PrjAttrib_ plus the attribute number plus DRAMELOR.cyrera or
+        ' The list file is PrjAttrib_ plus the attribute number plus D2C.cyrera or
         ' .cyrera, depending on the active data set, with one value per line.
-        If sUserDRAMELOR = "DRAMELOR" Then sName = "DRAMELOR.cyrera" Else sName = ".cyrera"
+        If sUserD2C = "D2C" Then sName = "D2C.cyrera" Else sName = ".cyrera"
         If System.IO.File.Exists(sStdPath.TrimEnd("\") & "\PAM\" & "PrjAttrib_" & MyAttrProj(iTag).CyreraAttrNum.ToString & sName) Then
             Dim sDataComboBox() As String = System.IO.File.ReadAllLines(sStdPath.TrimEnd("\") & "\PAM\" & "PrjAttrib_" & MyAttrProj(iTag).CyreraAttrNum.ToString & sName, System.Text.Encoding.Default)
             MyComboBoxValue(iTag).Items.AddRange(sDataComboBox)
@@ -853,8 +853,8 @@ Public Class FormPrjAttr
         Next
 
         ' Every file holds one line per attribute index, so line i of each file belongs to
-        ' attribute i. The DRAMELOR set and the User set use separate files.
-        If sUserDRAMELOR = "DRAMELOR" Then
+        ' attribute i. The D2C set and the User set use separate files.
+        If sUserD2C = "D2C" Then
             IO.File.WriteAllLines(sStdPath.TrimEnd("\") & "\PAM\PAM_CAND2C.cyrera", tsCustAttribName, System.Text.Encoding.Default)
             IO.File.WriteAllLines(sStdPath.TrimEnd("\") & "\PAM\PAM_PAUD2C.cyrera", tsAttribUsed, System.Text.Encoding.Default)
             IO.File.WriteAllLines(sStdPath.TrimEnd("\") & "\PAM\PAM_CHKD2C.cyrera", tsCustCheckBox, System.Text.Encoding.Default)
@@ -922,7 +922,7 @@ Public Class FormPrjAttr
 
     Private Sub IsUserDRAMELOR()
         If Me.CheckBoxUserDRAMELOR.CheckState = CheckState.Checked Then
-            sUserDRAMELOR = "DRAMELOR"
+            sUserD2C = "D2C"
             ' The user's own hide-edit choice is saved before it is forced on. CheckBox2 is
             ' disabled first, so its CheckedChanged handler does not write the forced True back to
             ' HideEdit.
@@ -930,7 +930,7 @@ Public Class FormPrjAttr
             CheckBox2.Enabled = False
             CheckBox2.Checked = True
         Else
-            sUserDRAMELOR = "User"
+            sUserD2C = "User"
             Dim sUserDRAMELORHide = CyreraReadXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "HideEdit")
             If sUserDRAMELORHide = "" Or sUserDRAMELORHide = "..." Then
                 sUserDRAMELORHide = "False"
@@ -944,7 +944,7 @@ Public Class FormPrjAttr
             CheckBox2.Checked = bUserEdit
             CheckBox2.Enabled = True
         End If
-        CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "UsedAttributes", sUserDRAMELOR)
+        CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "UsedAttributes", sUserD2C)
 
         ' iStart is still 0 when Load calls this, so reload and resort run only for a later click;
         ' Load sorts on its own.
@@ -975,8 +975,8 @@ Public Class FormPrjAttr
 
     Private Sub ReloadData()
 
-        If sUserDRAMELOR = "DRAMELOR" Then
-            Call ChangeDataToDRAMELOR()
+        If sUserD2C = "D2C" Then
+            Call ChangeDataToD2C()
         Else
             Call ChangeDataToUser()
         End If
@@ -1020,9 +1020,9 @@ Public Class FormPrjAttr
         End If
     End Sub
 
-    'Limits modifications of project attributes only in the options window (DRAMELOR or user).
+    'Limits modifications of project attributes only in the options window (D2C or user).
     Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox2.CheckedChanged
-        ' Only a change made by the user is saved; while DRAMELOR forces the box on, it is
+        ' Only a change made by the user is saved; while D2C forces the box on, it is
         ' disabled.
         If CheckBox2.Enabled = True Then
             CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "HideEdit", CheckBox2.Checked.ToString)
