@@ -45,11 +45,13 @@ Public Class ClAttrRW
                 MyCommand.Parameters.AddWithValue("@projectID", sProjectID)
                 MyReader = MyCommand.ExecuteReader
                 ' Column index 3 is read from select *, so the table's column order decides what
-                ' is returned.
-                sAttributes(1, iLoop) = MyReader.Item(3).ToString
+                ' is returned. An attribute with no row keeps an empty entry.
+                If MyReader.Read() Then sAttributes(1, iLoop) = MyReader.Item(3).ToString
+                MyReader.Close()
                 MyCommand = New System.Data.SQLite.SQLiteCommand("select * from ProjectMasterAttributes2 where attributeID=" & CInt(sAttributes(0, iLoop)).ToString, SqLiteConn)
                 MyReader = MyCommand.ExecuteReader
-                sAttributes(2, iLoop) = MyReader.Item(3).ToString
+                If MyReader.Read() Then sAttributes(2, iLoop) = MyReader.Item(3).ToString
+                MyReader.Close()
             Next
 
         Catch ex As Exception
@@ -83,7 +85,8 @@ Public Class ClAttrRW
             Dim MyReader As System.Data.SQLite.SQLiteDataReader
             MyReader = MyCommand.ExecuteReader
 
-            sAttributeValue = MyReader.Item(3).ToString
+            If MyReader.Read() Then sAttributeValue = MyReader.Item(3).ToString
+            MyReader.Close()
 
         Catch ex As Exception
             MsgBox(ex.ToString)
@@ -163,9 +166,11 @@ Public Class ClAttrRW
             SqLiteConn.Open()
             MyReader = MyCommand.ExecuteReader
 
-            ' An empty first column means no row exists for this project and attribute, so a row
-            ' is inserted instead of updated.
-            If MyReader.Item(0).ToString = "" Then
+            ' When no row can be read for this project and attribute, a row is inserted instead of
+            ' updated.
+            Dim bNoRow As Boolean = Not MyReader.Read()
+            MyReader.Close()
+            If bNoRow Then
                 MyCommand = New System.Data.SQLite.SQLiteCommand("insert into ProjectAttributes (attributeID,projectID,attributeValue) values(@attributeID,@projectID,@attributeValue)", SqLiteConn)
             Else
                 MyCommand = New System.Data.SQLite.SQLiteCommand("update ProjectAttributes set attributeValue=@attributeValue where attributeID=@attributeID and projectID=@projectID", SqLiteConn)
@@ -312,8 +317,10 @@ Public Class ClAttrRW
                 Dim MyReader As System.Data.SQLite.SQLiteDataReader
                 MyReader = MyCommand.ExecuteReader
 
+                Dim bNoRow As Boolean = Not MyReader.Read()
+                MyReader.Close()
                 ' No row is inserted, because the state must apply to all projects at once.
-                If MyReader.Item(0).ToString = "" Then
+                If bNoRow Then
                     'tüm projeler için yapılması gerekiyor bu yüzden projectattributes2 insert yapılmayacak
                 Else
                     ' The master table has no project column, so this changes the state for every
