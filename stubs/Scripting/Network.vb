@@ -31,10 +31,10 @@ Namespace Scripting
         End Property
 
         ''' <summary>
-        ''' Mapped letters in order, as "X:" to "\\server\share".
+        ''' Mapped letters in the order they were mapped, as "X:" to "\\server\share".
         ''' </summary>
-        Public Function All() As SortedDictionary(Of String, String)
-            Dim dMap As New SortedDictionary(Of String, String)
+        Public Function All() As Dictionary(Of String, String)
+            Dim dMap As New Dictionary(Of String, String)
             If File.Exists(RecordFile) Then
                 For Each sLine As String In File.ReadAllLines(RecordFile)
                     Dim iBar As Integer = sLine.IndexOf("|"c)
@@ -63,7 +63,7 @@ Namespace Scripting
             Return bFound
         End Function
 
-        Private Sub Save(dMap As SortedDictionary(Of String, String))
+        Private Sub Save(dMap As Dictionary(Of String, String))
             Directory.CreateDirectory(Path.GetDirectoryName(RecordFile))
             File.WriteAllLines(RecordFile, dMap.Select(Function(kv) kv.Key & "|" & kv.Value))
         End Sub
