@@ -29,6 +29,12 @@ if [ "$host" != none ]; then
   [ "$host" = stopped ] && kill $hostpid && wait $hostpid 2>/dev/null || true
 fi
 
+# Native calls get the program's Windows paths as they are (Image.FromFile of the customisation
+# logo, Std\PAM\PAMCUST\<logo>): each file of Std/PAM/PAMCUST is also linked under that name.
+for f in "$run"/data/Std/PAM/PAMCUST/*; do
+  [ -f "$f" ] && ln -sf "$f" "$run/data/Std\\PAM\\PAMCUST\\${f##*/}"
+done
+
 pam=$(runtime ProjectAttributesManager)
 if [ -n "${DISPLAY:-}" ]; then "$pam" "$run/Prg/ProjectAttributesManager.exe"
 else xvfb-run -a -s "-screen 0 1280x1024x24" "$pam" "$run/Prg/ProjectAttributesManager.exe"; fi
