@@ -22,10 +22,12 @@ export MONO_IOMAP=all PATH="$top/stubs/bin:$PATH"
 runtime() { ln -f "$(readlink -f "$(command -v mono)")" "$run/bin/$1" 2>/dev/null || cp -f "$(readlink -f "$(command -v mono)")" "$run/bin/$1"; echo "$run/bin/$1"; }
 
 if [ "$host" != none ]; then
-  "$(runtime Allplan_2022)" "$run/Prg/Allplan_2022.exe" root="$run/data" "${args[@]}" &
+  "$(runtime Allplan_2022)" "$run/Prg/Allplan_2022.exe" root="$run/data" "${args[@]}" > "$run/host.log" &
   hostpid=$!
   trap 'kill $hostpid 2>/dev/null || true' EXIT
-  for _ in $(seq 50); do [ -f "$run/data/Prj/AllplanProjectDB.db3" ] && [ -n "$(jobs -r)" ] && sleep 1 && break; sleep 0.2; done
+  # The host stand-in prints its line once its setup is done.
+  for _ in $(seq 100); do grep -qs running "$run/host.log" && break; sleep 0.2; done
+  cat "$run/host.log"
   [ "$host" = stopped ] && kill $hostpid && wait $hostpid 2>/dev/null || true
 fi
 

@@ -117,17 +117,22 @@ Public Class BelbeTraTests
 
     <Fact>
     Public Sub B9_RestartTimer_ReplacesTheRunningTimerProcess()
-        Dim Timers = Function() Process.GetProcesses().Where(Function(p) p.ProcessName.ToLower = "allsavetimer").Select(Function(p) p.Id).ToArray
+        ' Exactly one timer left running, other than iNot: its id, or -1 after 10 s.
+        Dim SingleTimer = Function(iNot As Integer)
+                              For iTry As Integer = 1 To 50
+                                  Dim ti As Integer() = Process.GetProcesses().Where(Function(p) p.ProcessName.ToLower = "allsavetimer").Select(Function(p) p.Id).ToArray
+                                  If ti.Length = 1 AndAlso ti(0) <> iNot Then Return ti(0)
+                                  Threading.Thread.Sleep(200)
+                              Next
+                              Return -1
+                          End Function
         CF.cyreraRestartTimer()
-        Threading.Thread.Sleep(3000)
-        Dim tiFirst As Integer() = Timers()
-        Assert.Single(tiFirst)
+        Dim iFirst As Integer = SingleTimer(0)
+        Assert.NotEqual(-1, iFirst)
         CF.cyreraRestartTimer()
-        Threading.Thread.Sleep(3000)
-        Dim tiSecond As Integer() = Timers()
-        Assert.Single(tiSecond)
-        Assert.NotEqual(tiFirst(0), tiSecond(0))
-        Process.GetProcessById(tiSecond(0)).Kill()
+        Dim iSecond As Integer = SingleTimer(iFirst)
+        Assert.NotEqual(-1, iSecond)
+        Process.GetProcessById(iSecond).Kill()
     End Sub
 
     <Fact>
