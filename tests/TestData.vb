@@ -12,20 +12,22 @@ Friend Module TestData
         Dim sFile As String = Path.Combine(sFolder, "AllplanProjectDB.db3")
         Using oConn As New System.Data.SQLite.SQLiteConnection("Data Source=" & sFile & ";")
             oConn.Open()
-            Dim sSql As String = "create table ProjectAttributes (id integer primary key, attributeID integer, projectID integer, attributeValue text);" &
-                "create table ProjectMasterAttributes2 (id integer primary key, attributeID integer, attributeName text, attributeState integer);"
+            Using oCmd As New System.Data.SQLite.SQLiteCommand("create table ProjectAttributes (id integer primary key, attributeID integer, projectID integer, attributeValue text);" &
+                "create table ProjectMasterAttributes2 (id integer primary key, attributeID integer, attributeName text, attributeState integer)", oConn)
+                oCmd.ExecuteNonQuery()
+            End Using
             ' Each row is "attributeID|projectID|value" or "attributeID|state" for the master table.
             For Each sRow As String In tsRows
                 Dim ts As String() = sRow.Split("|"c)
-                If ts.Length = 3 Then
-                    sSql &= "insert into ProjectAttributes (attributeID, projectID, attributeValue) values (" & CInt(ts(0)) & "," & CInt(ts(1)) & ",'" & ts(2) & "');"
-                Else
-                    sSql &= "insert into ProjectMasterAttributes2 (attributeID, attributeName, attributeState) values (" & CInt(ts(0)) & ",'x'," & CInt(ts(1)) & ");"
-                End If
+                Using oCmd As New System.Data.SQLite.SQLiteCommand(If(ts.Length = 3,
+                    "insert into ProjectAttributes (attributeID, projectID, attributeValue) values (@a, @b, @c)",
+                    "insert into ProjectMasterAttributes2 (attributeID, attributeName, attributeState) values (@a, 'x', @b)"), oConn)
+                    oCmd.Parameters.AddWithValue("@a", CInt(ts(0)))
+                    oCmd.Parameters.AddWithValue("@b", CInt(ts(1)))
+                    If ts.Length = 3 Then oCmd.Parameters.AddWithValue("@c", ts(2))
+                    oCmd.ExecuteNonQuery()
+                End Using
             Next
-            Using oCmd As New System.Data.SQLite.SQLiteCommand(sSql, oConn)
-                oCmd.ExecuteNonQuery()
-            End Using
         End Using
         Return sFile
     End Function

@@ -12,15 +12,21 @@ Module Example
         Using oConn As New System.Data.SQLite.SQLiteConnection("Data Source=" & sDb & ";")
             oConn.Open()
             Using oCmd As New System.Data.SQLite.SQLiteCommand("create table ProjectAttributes (id integer primary key, attributeID integer, projectID integer, attributeValue text);" &
-                "create table ProjectMasterAttributes2 (id integer primary key, attributeID integer, attributeName text, attributeState integer);" &
-                "insert into ProjectMasterAttributes2 (attributeID, attributeName, attributeState) values (405, 'Client', 0), (408, 'City', 0);" &
-                "insert into ProjectAttributes (attributeID, projectID, attributeValue) values (405, 1, 'Town council')", oConn)
+                "create table ProjectMasterAttributes2 (id integer primary key, attributeID integer, attributeName text, attributeState integer)", oConn)
                 oCmd.ExecuteNonQuery()
             End Using
+            For Each sMaster As String In {"405|Client", "408|City"}
+                Using oCmd As New System.Data.SQLite.SQLiteCommand("insert into ProjectMasterAttributes2 (attributeID, attributeName, attributeState) values (@id, @name, 0)", oConn)
+                    oCmd.Parameters.AddWithValue("@id", CInt(sMaster.Split("|"c)(0)))
+                    oCmd.Parameters.AddWithValue("@name", sMaster.Split("|"c)(1))
+                    oCmd.ExecuteNonQuery()
+                End Using
+            Next
         End Using
         File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PAM_Attr_eng.cyrera"), {"0405 Client", "0408 City"})
 
         Dim RW As New dalleRel.ClAttrRW
+        RW.cyreraAttrWriteOne(sDb, "1", "405", "Town council", "eng", "<PASS>")
         Console.WriteLine("write 408 = Lyon: " & RW.cyreraAttrWriteOne(sDb, "1", "408", "Lyon", "eng", sPrj) & " row(s)")
         Console.WriteLine("read 408: " & RW.cyreraAttrReadOne(sDb, "1", "408"))
         Dim tsAll As String(,) = CType(RW.cyreraAttrReadAll(sDb, "1", "eng"), String(,))
