@@ -115,12 +115,21 @@ Public Class BelbeTraTests
         Assert.Equal("Arial", CF.cyreraUsedFont())
     End Sub
 
+    ''' <summary>A process can end while it is listed; it is then no timer.</summary>
+    Private Shared Function IsTimer(oProcess As Process) As Boolean
+        Try
+            Return oProcess.ProcessName.ToLower = "allsavetimer"
+        Catch ex As InvalidOperationException
+            Return False
+        End Try
+    End Function
+
     <Fact>
     Public Sub B9_RestartTimer_ReplacesTheRunningTimerProcess()
         ' Exactly one timer left running, other than iNot: its id, or -1 after 10 s.
         Dim SingleTimer = Function(iNot As Integer)
                               For iTry As Integer = 1 To 50
-                                  Dim ti As Integer() = Process.GetProcesses().Where(Function(p) p.ProcessName.ToLower = "allsavetimer").Select(Function(p) p.Id).ToArray
+                                  Dim ti As Integer() = Process.GetProcesses().Where(Function(p) IsTimer(p)).Select(Function(p) p.Id).ToArray
                                   If ti.Length = 1 AndAlso ti(0) <> iNot Then Return ti(0)
                                   Threading.Thread.Sleep(200)
                               Next
@@ -129,6 +138,8 @@ Public Class BelbeTraTests
         CF.cyreraRestartTimer()
         Dim iFirst As Integer = SingleTimer(0)
         Assert.NotEqual(-1, iFirst)
+        ' The stand-in's first process, which started the timer under its name, ends meanwhile.
+        Threading.Thread.Sleep(1000)
         CF.cyreraRestartTimer()
         Dim iSecond As Integer = SingleTimer(iFirst)
         Assert.NotEqual(-1, iSecond)
