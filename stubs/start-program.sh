@@ -22,6 +22,7 @@ export MONO_IOMAP=all PATH="$top/stubs/bin:$PATH"
 runtime() { ln -f "$(readlink -f "$(command -v mono)")" "$run/bin/$1" 2>/dev/null || cp -f "$(readlink -f "$(command -v mono)")" "$run/bin/$1"; echo "$run/bin/$1"; }
 
 if [ "$host" != none ]; then
+  rm -f "$run/host.log"
   "$(runtime Allplan_2022)" "$run/Prg/Allplan_2022.exe" root="$run/data" "${args[@]}" > "$run/host.log" &
   hostpid=$!
   trap 'kill $hostpid 2>/dev/null || true' EXIT
@@ -39,4 +40,4 @@ done
 
 pam=$(runtime ProjectAttributesManager)
 if [ -n "${DISPLAY:-}" ]; then "$pam" "$run/Prg/ProjectAttributesManager.exe"
-else xvfb-run -a -s "-screen 0 1280x1024x24" "$pam" "$run/Prg/ProjectAttributesManager.exe"; fi
+else xvfb-run -a -s "-screen 0 1280x1600x24" "$pam" "$run/Prg/ProjectAttributesManager.exe"; fi
