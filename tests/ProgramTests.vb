@@ -126,7 +126,6 @@ Public Class ProgramTests
     <Fact>
     Public Sub P14_WriteOne_ReadOne_PrjAttReadAll()
         Dim sDb As String = TestData.NewDatabase(sRoot)
-        Directory.CreateDirectory(sAppPam)
         File.WriteAllLines(Path.Combine(sAppPam, "PAM_Attr_eng.cyrera"), {"0408 City"})
         Dim sPrj As String = Directory.CreateDirectory(Path.Combine(sRoot, "House.prj")).FullName
         Assert.Equal("1", MyAttrRW.CyreraAttrWriteOne(sDb, "7", "408", "Lyon", "eng", sPrj))

@@ -29,8 +29,7 @@ Module Host
             Dim iEq As Integer = sArg.IndexOf("="c)
             If iEq > 0 Then dSettings(sArg.Substring(0, iEq)) = sArg.Substring(iEq + 1)
         Next
-        Dim sExe As String = Process.GetCurrentProcess().MainModule.FileName
-        If Not sExe.EndsWith(".exe", StringComparison.OrdinalIgnoreCase) Then sExe = Reflection.Assembly.GetEntryAssembly().Location
+        Dim sExe As String = Reflection.Assembly.GetEntryAssembly().Location
         Dim sVersion As String = Path.GetFileNameWithoutExtension(sExe).Replace("Allplan_", "") & ".0"
         Dim sRoot As String = Path.GetFullPath(dSettings("root"))
         Dim sPrj As String = Path.Combine(sRoot, "Prj")
