@@ -41,17 +41,17 @@ Module Host
         Next
 
         Dim sMachine As String = "HKEY_LOCAL_MACHINE\Software\Nemetschek\Allplan\" & sVersion
-        Registry.SetValue("HKEY_CURRENT_USER\Software\Nemetschek\Allplan\" & sVersion & "\Settings", "Language", dSettings("lang"))
-        Registry.SetValue(sMachine & "\InstallTrace", "Language", dSettings("lang"))
-        Registry.SetValue(sMachine & "\InstallTrace", "NETMANAGER", "off")
-        Registry.SetValue(sMachine & "\InstallRoot", "ProgramDataDrive", "")
-        Registry.SetValue(sMachine & "\InstallRoot", "ProgramDataPath", sProgramData)
-        Registry.SetValue(sMachine & "\InstallRoot", "ProgramDrive", "")
-        Registry.SetValue(sMachine & "\InstallRoot", "ProgramPath", Path.GetDirectoryName(sExe))
-        Registry.SetValue(sMachine & "\InstallRoot", "ProgramName", Path.GetFileName(sExe))
-        Registry.SetValue(sMachine & "\InstallRoot\CustomizedPaths", "Prj", sPrj)
-        Registry.SetValue(sMachine & "\InstallRoot\CustomizedPaths", "Std", sStd)
-        Registry.SetValue("HKEY_CURRENT_USER\Control Panel\Desktop\WindowMetrics", "AppliedDPI", 96, RegistryValueKind.DWord)
+        SetValue("HKEY_CURRENT_USER\Software\Nemetschek\Allplan\" & sVersion & "\Settings", "Language", dSettings("lang"))
+        SetValue(sMachine & "\InstallTrace", "Language", dSettings("lang"))
+        SetValue(sMachine & "\InstallTrace", "NETMANAGER", "off")
+        SetValue(sMachine & "\InstallRoot", "ProgramDataDrive", "")
+        SetValue(sMachine & "\InstallRoot", "ProgramDataPath", sProgramData)
+        SetValue(sMachine & "\InstallRoot", "ProgramDrive", "")
+        SetValue(sMachine & "\InstallRoot", "ProgramPath", Path.GetDirectoryName(sExe))
+        SetValue(sMachine & "\InstallRoot", "ProgramName", Path.GetFileName(sExe))
+        SetValue(sMachine & "\InstallRoot\CustomizedPaths", "Prj", sPrj)
+        SetValue(sMachine & "\InstallRoot\CustomizedPaths", "Std", sStd)
+        SetValue("HKEY_CURRENT_USER\Control Panel\Desktop\WindowMetrics", "AppliedDPI", 96, RegistryValueKind.DWord)
 
         File.WriteAllText(Path.Combine(sProgramData, "Etc", "NetManager.xml"), "<?xml version=""1.0"" encoding=""utf-16""?>" & vbCrLf & "<NetManager><Path>" & sRoot & "</Path></NetManager>", Text.Encoding.Unicode)
         For Each sLang As String In {"en", "fr"}
@@ -72,6 +72,17 @@ Module Host
         End If
         Console.WriteLine("Host stand-in " & sVersion & " running: project " & iNumber & " " & dSettings("name") & " in " & sProject & " (root " & sRoot & ", lang " & dSettings("lang") & ", COM " & dSettings("com") & ")")
         Threading.Thread.Sleep(Threading.Timeout.Infinite)
+    End Sub
+
+    ''' <summary>
+    ''' Registry.SetValue through a key that is closed at once: Mono then writes the value to its
+    ''' store before the program, another process, reads it (it keeps a Registry.SetValue in memory).
+    ''' </summary>
+    Private Sub SetValue(sKey As String, sName As String, oValue As Object, Optional eKind As RegistryValueKind = RegistryValueKind.String)
+        Dim oHive As RegistryKey = If(sKey.StartsWith("HKEY_LOCAL_MACHINE\"), Registry.LocalMachine, Registry.CurrentUser)
+        Using oKey As RegistryKey = oHive.CreateSubKey(sKey.Substring(sKey.IndexOf("\"c) + 1))
+            oKey.SetValue(sName, oValue, eKind)
+        End Using
     End Sub
 
     Private Sub WriteDefinitions(sFile As String, tsDef(,) As String, sLang As String)
