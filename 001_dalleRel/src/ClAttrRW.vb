@@ -187,6 +187,8 @@ Public Class ClAttrRW
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            ' A value that the database did not take is not mirrored to PrjAtt.dat either.
+            Return sResult
         Finally
             SqLiteConn.Close()
         End Try
@@ -246,8 +248,8 @@ Public Class ClAttrRW
             Dim iLoop1, iTotalLoop As Integer
 
             ' The header is compared case-insensitively after trimming, then rewritten in its
-            ' standard form.
-            If String.Compare((sPrjAtts(0) + " ").Trim, "Version 1", True) = 0 Then
+            ' standard form. An empty file gets the header like a file without one.
+            If sPrjAtts.Length > 0 AndAlso String.Compare((sPrjAtts(0) + " ").Trim, "Version 1", True) = 0 Then
                 ' versiyon 1
                 sPrjAtts(0) = "Version 1"
             Else
