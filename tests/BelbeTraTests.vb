@@ -98,8 +98,10 @@ Public Class BelbeTraTests
     Public Sub B7_NetUse2K_ParsesNetUseOutputOfTheCmdStandIn()
         File.Delete(Scripting.NetDrives.RecordFile)
         Scripting.NetDrives.Add("Z:", "\\srv\first")
-        Assert.Equal("Y:", CF.cyreraNetUseDrive2K("\\srv\share", sApp))
-        Assert.Equal("\\srv\share", Scripting.NetDrives.Share("Y:"))
+        ' Under Mono the drive root of a letter is "/", so no listed letter turns back into the
+        ' share: none comes back, not another mapping's.
+        Assert.Equal("", CF.cyreraNetUseDrive2K("\\srv\my share", sApp))
+        Assert.Equal("\\srv\my share", Scripting.NetDrives.Share("Y:"))
         CF.cyreraNetUseDelete2K("Y:")
         CF.cyreraNetUseDelete2K("Z: & del")
         Assert.Equal({"Z:"}, Scripting.NetDrives.All().Keys.ToArray)
@@ -156,7 +158,7 @@ Public Class BelbeTraTests
         Assert.True(CF.cyreraAddInfoReport("Allsave", "2022", "eng", {"line"}))
         Assert.Equal("line", File.ReadAllLines(Path.Combine(sApp, "Data2022", "Report.cyrera")).Last)
         Directory.SetCurrentDirectory(sDir)
-        Assert.False(CF.cyreraAddReportUpdate("Allsave", "2022", "eng", {"line"}))
+        Assert.True(CF.cyreraAddReportUpdate("Allsave", "2022", "eng", {"line"}))
     End Sub
 
     <Fact>
@@ -193,9 +195,8 @@ Public Class BelbeTraTests
         Assert.Equal(sUser & "@20221231@00" & sVers, CF.cyreraConvLineInfo(s135, 84, sComp, sDir))
         Assert.Equal(s84 & sComp & "@000@00000000000000000000000000000000", CF.cyreraConvLineInfo(s84, 138, sComp, sDir))
         Assert.Equal(sUser & sComp & "@20221231" & sProg & sVers, CF.cyreraChgLine(s138, 135, sComp, sVers))
-        ' From another length, columns 1-51 and 69-77 are kept around the given version: "C" is the
-        ' first character of the 135 line's computer field.
-        Assert.Equal(sUser & "C20221231@00" & sVers & sComp & sProg, CF.cyreraChgLine(s135, 138, sComp, "00"))
+        ' From another length, columns 1-50, the separator and 69-77 are kept around the given version.
+        Assert.Equal(sUser & "@20221231@00" & sVers & sComp & sProg, CF.cyreraChgLine(s135, 138, sComp, "00"))
         Assert.Equal(sUser & sComp & "@20221231" & sProg & sVers, CF.cyreraChgLine(s135, 135, sComp, sVers))
         Assert.Equal(s84, CF.cyreraChgLine(s84, 84, sComp, sVers))
     End Sub

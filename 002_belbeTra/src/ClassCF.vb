@@ -572,7 +572,7 @@ Public Class ClassCF
         Dim brRootDrive As String = Directory.GetDirectoryRoot(sFileName).TrimEnd("\"c)
 
         Dim s_UNC1 As String
-        s_UNC1 = "cmd /c ""Net use " & brRootDrive & " > """ & sAppPath.TrimEnd("\"c) & "\DataTemp\netuse.cyrera"""""
+        s_UNC1 = "cmd /c ""Net use """ & brRootDrive & """ > """ & sAppPath.TrimEnd("\"c) & "\DataTemp\netuse.cyrera"""""
 
         ' Shell is only reached when the drive root contains none of the characters rejected by
         ' cyreraIsSafeCmdArg.
@@ -611,7 +611,7 @@ Public Class ClassCF
     ''' <summary>
     ''' After "net use *" takes a free letter, the full listing is scanned past its two header
     ''' lines. Each "X:" found is turned back into a UNC name and compared case-insensitively with
-    ''' sUNCRoot.
+    ''' sUNCRoot. With no match, "" comes back.
     ''' </summary>
     Public Function cyreraNetUseDrive2K(ByVal sUNCRoot As String, ByVal sAppPath As String) As String
 
@@ -621,7 +621,7 @@ Public Class ClassCF
 
         Dim s_UNC As String
 
-        s_UNC = "cmd /c ""Net use * " & sUNCRoot & """ /persistent:no"
+        s_UNC = "cmd /c ""Net use * """ & sUNCRoot & """ /persistent:no"""
 
         Dim iError As Integer = 0
 
@@ -661,6 +661,8 @@ Public Class ClassCF
                                 If sLocName.ToLower = sUNCRoot.ToLower Then
                                     i1 = txtLines(i).Length
                                     iFound = txtLines.Length
+                                Else
+                                    sDriveLetter = ""
                                 End If
                             End If
                             i1 += 1
@@ -700,8 +702,8 @@ Public Class ClassCF
     End Sub
 
     ''' <summary>
-    ''' Nothing counts as acceptable. Spaces pass, and callers concatenate the argument without
-    ''' quoting.
+    ''' Nothing counts as acceptable. Spaces pass: a share or drive root is quoted where it goes to
+    ''' net use.
     ''' </summary>
     Private Function cyreraIsSafeCmdArg(ByVal sArg As String) As Boolean
 
@@ -836,7 +838,7 @@ Public Class ClassCF
         System.IO.File.WriteAllLines(ts(1), tsLineReport, System.Text.Encoding.Default)
 
         cyreraAddInfoReport = False
-        sDLL = cyreraCallDll_P("repo.dll", "InsertLineReport", "bDoInsert", ts)
+        sDLL = cyreraCallDll_P(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\repo.dll", "InsertLineReport", "bDoInsert", ts)
         If sDLL <> "<Unfound>" Then
             cyreraAddInfoReport = True
         End If
@@ -848,7 +850,7 @@ Public Class ClassCF
         tsRepInfo(3) = "NemReport_1"
         tsRepInfo(4) = "Data" & sVersion & "\Report.cyrera"
 
-        cyreraCallDll_P("repo.dll", "StartRep", "sUpReport", tsRepInfo)
+        cyreraCallDll_P(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\repo.dll", "StartRep", "sUpReport", tsRepInfo)
 
     End Function
 
@@ -862,7 +864,7 @@ Public Class ClassCF
         System.IO.File.WriteAllLines(ts(1), tsLineReport, System.Text.Encoding.Default)
 
         cyreraAddReportUpdate = False
-        sDLL = cyreraCallDll_P("repo.dll", "InsertLineReport", "bDoInsert", ts)
+        sDLL = cyreraCallDll_P(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\repo.dll", "InsertLineReport", "bDoInsert", ts)
         If sDLL <> "<Unfound>" Then
             cyreraAddReportUpdate = True
         End If
@@ -874,7 +876,7 @@ Public Class ClassCF
         ' Update reports are keyed per tool, for example "NemReport_2-2" for Allsave.
         tsRepInfo(3) = "NemReport_2-" & cyreraAppNumber(sAppTitre).ToString
         tsRepInfo(4) = "ReportUpdate.cyrera"
-        cyreraCallDll_P("repo.dll", "StartRep", "sUpReport", tsRepInfo)
+        cyreraCallDll_P(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\repo.dll", "StartRep", "sUpReport", tsRepInfo)
 
     End Function
 
@@ -1039,7 +1041,7 @@ Public Class ClassCF
                 End If
                 sNewData = sNewData & Mid(sNewLine, 63, 22)
             Else
-                sNewData = Mid(sNewLine, 1, 51) & Mid(sNewLine, 69, 9) & sVersDat & Mid(sNewLine, 114)
+                sNewData = Mid(sNewLine, 1, 50) & "@" & Mid(sNewLine, 69, 9) & sVersDat & Mid(sNewLine, 114)
                 If iLineLength = 138 Then
                     sNewData = sNewData & sCompName & Mid(sNewLine, 77, 37)
                 End If

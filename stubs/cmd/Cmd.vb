@@ -8,14 +8,17 @@
 Module Cmd
 
     Function Main(args As String()) As Integer
-        Dim sLine As String = String.Join(" ", args.SkipWhile(Function(s) s.ToLower <> "/c").Skip(1)).Replace("""", "")
+        ' The line as cmd /c gets it: the items that hold a space quoted again, then the first and
+        ' the last quote dropped. A word runs to a space outside quotes ("\\srv\my share" is one).
+        Dim sLine As String = String.Join(" ", args.SkipWhile(Function(s) s.ToLower <> "/c").Skip(1).Select(Function(s) If(s.Contains(" "), """" & s & """", s)))
+        If sLine.StartsWith("""") Then sLine = sLine.Substring(1).Remove(sLine.LastIndexOf(""""c) - 1, 1)
         Dim sOutFile As String = Nothing
         Dim iRedirect As Integer = sLine.IndexOf(">"c)
         If iRedirect >= 0 Then
-            sOutFile = sLine.Substring(iRedirect + 1).Trim()
+            sOutFile = sLine.Substring(iRedirect + 1).Trim().Replace("""", "")
             sLine = sLine.Substring(0, iRedirect)
         End If
-        Dim tsWords As String() = sLine.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+        Dim tsWords As String() = Regex.Matches(sLine, "(?:""[^""]*""|[^\s""])+").Cast(Of Match).Select(Function(m) m.Value.Replace("""", "")).ToArray
         If tsWords.Length < 2 OrElse tsWords(0).ToLower <> "net" OrElse tsWords(1).ToLower <> "use" Then
             Console.Error.WriteLine("'" & sLine.Trim() & "' is not recognized by this stand-in.")
             Return 1
