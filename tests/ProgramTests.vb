@@ -40,6 +40,9 @@ Public Class ProgramTests
         Assert.Equal("1500" & vbTab & "Site manager", tsOut(tsOut.Length - 1))
         Assert.DoesNotContain(tsOut, Function(s) s.Contains("Internal key"))
         Assert.Equal(tsOut.Length - 1, iPamMaxAttr)
+        File.Delete(Path.Combine(sStdPath, "Xml", "AttributeDefinitionCollectionLocal_en.xml"))
+        cyreraTools.AttribList()
+        Assert.Equal("0420" & vbTab & "Storeys", File.ReadAllLines(Path.Combine(sAppPam, "PAM_Attr_eng.cyrera")).Last)
     End Sub
 
     <Fact>
@@ -121,6 +124,10 @@ Public Class ProgramTests
         Assert.Equal("Studio", TestData.Query(sDb, "select attributeValue from ProjectAttributes where attributeID=406 and projectID=7"))
         Assert.Equal("Other project", TestData.Query(sDb, "select attributeValue from ProjectAttributes where attributeID=406 and projectID=8"))
         Assert.Equal({"Version 3", "405|Client|City council", "406|Architect|Studio"}, File.ReadAllLines(Path.Combine(sPrj, "PrjAtt.dat"), Text.Encoding.Unicode))
+        ' An old file, ANSI without a byte order mark, gets the header and keeps its lines.
+        File.WriteAllLines(Path.Combine(sPrj, "PrjAtt.dat"), {"405|Client|Town council"}, Text.Encoding.ASCII)
+        MyAttrRW.CyreraAttrWriteAll(sDb, "7", {"Mayor", "Studio"}, {"City council", "Studio"}, "eng", sPrj)
+        Assert.Equal({"Version 3", "405|Client|Mayor"}, File.ReadAllLines(Path.Combine(sPrj, "PrjAtt.dat"), Text.Encoding.Unicode))
     End Sub
 
     <Fact>

@@ -43,15 +43,13 @@ Public Class ClAttrRW
 							MyCmd.Parameters.AddWithValue("@attributeID", CInt(tsAttribValue(0, iIndex)).ToString)
 							MyCmd.Parameters.AddWithValue("@projectID", sProjectID)
 							MyReader = MyCmd.ExecuteReader
-							MyReader.Read()
 							' select * is used, so the value is read by position; column 3 must
-							' stay the attribute value.
-							tsAttribValue(1, iIndex) = MyReader.GetValue(3).ToString
+							' stay the attribute value. A missing row leaves the value empty.
+							tsAttribValue(1, iIndex) = If(MyReader.Read(), MyReader.GetValue(3).ToString, "")
 							MyReader.Close()
 						End If
 					Catch ex As Exception
-						' A missing row makes Read return False and GetValue throw. The number is
-						' kept and its value is left empty.
+						' On any other failure the number is kept and its value is left empty.
 						tsAttribValue(1, iIndex) = ""
 					End Try
 				Next
@@ -169,6 +167,8 @@ Public Class ClAttrRW
 				Dim swMks As String = "Error - Value not saved"
 				If sLang = "fra" Then swMks = "Erreur - Valeur non sauvegardée"
 				MsgBox(swMks & vbCrLf & vbCrLf & sAttribFileName & vbCrLf & sAttributeID & " = " & sAttributeValue & vbCrLf & vbCrLf & ex.ToString)
+				' A value that the database did not take is not mirrored to PrjAtt.dat either.
+				Return sStatus
 			Finally
 				MyConn.Close()
 				MyConn.Dispose()
@@ -252,6 +252,7 @@ Public Class ClAttrRW
 						Else
 							MyCmd = New SQLiteCommand("insert into ProjectAttributes (attributeID,projectID,attributeValue) values(@attributeID,@projectID,'" & sAttributeValue.Replace("'", "''") & "')", MyConn)
 						End If
+						MyReader.Close()
 						MyCmd.Parameters.AddWithValue("@attributeID", sAttributeID)
 						MyCmd.Parameters.AddWithValue("@projectID", sProjectID)
 						sStatus = MyCmd.ExecuteNonQuery().ToString
@@ -281,9 +282,12 @@ Public Class ClAttrRW
 
 		If File.Exists(sPrjAttFileName) Then
 			Dim tsLines() As String
-			tsLines = IO.File.ReadAllLines(sPrjAttFileName, Encoding.Unicode)
-			' The header is compared without case and rewritten as exactly "Version 3".
-			If String.Compare((tsLines(0) & " ").Trim(), "Version 3", True) = 0 Then
+			' The UTF-16 files written below carry a byte order mark, which ReadAllLines detects; an
+			' old file without one is read as ANSI.
+			tsLines = IO.File.ReadAllLines(sPrjAttFileName, Encoding.Default)
+			' The header is compared without case and rewritten as exactly "Version 3". An empty
+			' file gets the header like an old one.
+			If tsLines.Length > 0 AndAlso String.Compare((tsLines(0) & " ").Trim(), "Version 3", True) = 0 Then
 				tsLines(0) = "Version 3"
 			Else
 				'If old format file, add version line

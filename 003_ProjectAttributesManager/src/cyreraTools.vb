@@ -26,10 +26,13 @@ Module cyreraTools
             Else
                 Dim key As RegistryKey
                 ' This branch always opens HKEY_LOCAL_MACHINE, whatever sKeyPart holds.
-                key = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-                key = key.OpenSubKey(sKeyPath)
+                Using baseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+                    key = baseKey.OpenSubKey(sKeyPath)
+                End Using
                 If Not key Is Nothing Then
-                    Return CType(key.GetValue(sKeyName, sDefaultValue), String)
+                    Using key
+                        Return CType(key.GetValue(sKeyName, sDefaultValue), String)
+                    End Using
                 Else
                     Return sDefaultValue
                 End If
@@ -289,8 +292,8 @@ Module cyreraTools
     End Sub
     Public Function CyreraReadXmlAttr(sFilePath As String)
         ' Layout: row 0 holds the number and row 1 the text, one column per attribute. ReDim
-        ' Preserve can grow only the last dimension. With no match, one empty column remains.
-        Dim sAttrNrName(,) As String = New String(2 - 1, 0) {}
+        ' Preserve can grow only the last dimension. With no match, no column is returned.
+        Dim sAttrNrName(,) As String = New String(2 - 1, -1) {}
         Try
             Dim xmlDoc As New Xml.XmlDocument()
             Dim xmlAttrNode As XmlNodeList
