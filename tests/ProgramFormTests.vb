@@ -133,6 +133,10 @@ Public Class ProgramFormTests
         Assert.Equal("Owner", MyAttrProj(0).CyreraUserName)
         oForm.Top = 77
         Assert.Equal("77", Setting("Top"))
+        ' Opened again in the D2C set, the window keeps the saved hide-edit choice.
+        oForm.Dispose()
+        OpenMainWindow()
+        Assert.Equal({"True", "True"}, {oForm.CheckBoxUserDRAMELOR.Checked.ToString, Setting("HideEdit")})
     End Sub
 
     <Fact>
@@ -166,6 +170,12 @@ Public Class ProgramFormTests
         Assert.Equal(120, oForm.PictureBoxPAM.Width)
         Assert.Equal({"User", "False", "False", "False"}, {sUserD2C, oForm.CheckBoxUserDRAMELOR.Visible.ToString, oForm.DataGridView1.Enabled.ToString, oForm.MyLabelAllpAttr(0).Visible.ToString})
         Assert.Equal({"405", "408", "410"}, LineOrder())
+        ' A file of three lines (title, logo, hide) opens the window too, sorted on column 1.
+        oForm.Dispose()
+        File.WriteAllLines(Path.Combine(sStdPath, "PAM", "PAMCUST", "PAMCustData.cyrera"), {"Studio", "logo.png", "hide"})
+        OpenMainWindow()
+        Assert.Equal({"True", "False"}, {oForm.DataGridView1.Enabled.ToString, oForm.MyLabelAllpAttr(0).Visible.ToString})
+        Assert.Equal({"408", "405", "410"}, LineOrder())
     End Sub
 
     <Fact>

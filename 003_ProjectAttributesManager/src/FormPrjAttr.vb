@@ -332,18 +332,21 @@ Public Class FormPrjAttr
             If sCustData.Length > 0 Then
                 Me.Text = Me.Text & " " & CyreraReadXml(sTradLang, "MENU__FOR") & " " & sCustData(0)
                 Dim tmpImage As System.Drawing.Image
-                tmpImage = System.Drawing.Image.FromFile(sStdPath.TrimEnd("\") & "\PAM\PAMCUST\" & sCustData(1))
-                PictureBoxPAM.BackgroundImage = tmpImage
-                PictureBoxPAM.Width = tmpImage.Width
+                ' A shorter file leaves out the later settings: logo, hide, sort column, grid off.
+                If sCustData.Length > 1 Then
+                    tmpImage = System.Drawing.Image.FromFile(sStdPath.TrimEnd("\") & "\PAM\PAMCUST\" & sCustData(1))
+                    PictureBoxPAM.BackgroundImage = tmpImage
+                    PictureBoxPAM.Width = tmpImage.Width
+                End If
                 ' A customised setup always works on the User data set and hides that choice.
                 sUserD2C = "User"
                 CheckBoxUserDRAMELOR.Checked = False
                 CheckBoxUserDRAMELOR.CheckState = CheckState.Unchecked
                 CheckBoxUserDRAMELOR.Visible = False
-                If sCustData(4).ToLower = "no" Then
+                If sCustData.Length > 4 AndAlso sCustData(4).ToLower = "no" Then
                     DataGridView1.Enabled = False
                 End If
-                If sCustData(2).ToLower = "hide" Then
+                If sCustData.Length > 2 AndAlso sCustData(2).ToLower = "hide" Then
                     ' AddDataRows reads bFormCust to hide the Allplan labels, so this must run
                     ' before the rows are built.
                     bFormCust = True
@@ -923,10 +926,11 @@ Public Class FormPrjAttr
     Private Sub IsUserDRAMELOR()
         If Me.CheckBoxUserDRAMELOR.CheckState = CheckState.Checked Then
             sUserD2C = "D2C"
-            ' The user's own hide-edit choice is saved before it is forced on. CheckBox2 is
-            ' disabled first, so its CheckedChanged handler does not write the forced True back to
-            ' HideEdit.
-            CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "HideEdit", CheckBox2.Checked.ToString)
+            ' The user's own hide-edit choice is saved before it is forced on; at Load (iStart 0)
+            ' the box still holds its designer default and HideEdit already holds the choice.
+            ' CheckBox2 is disabled first, so its CheckedChanged handler does not write the forced
+            ' True back to HideEdit.
+            If iStart > 0 Then CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "HideEdit", CheckBox2.Checked.ToString)
             CheckBox2.Enabled = False
             CheckBox2.Checked = True
         Else
@@ -960,13 +964,16 @@ Public Class FormPrjAttr
         '---Customisation Form
         If System.IO.File.Exists(sStdPath.TrimEnd("\") & "\PAM\PAMCUST\PAMCustData.cyrera") Then
             Dim sCustData() As String = System.IO.File.ReadAllLines(sStdPath.TrimEnd("\") & "\PAM\PAMCUST\PAMCustData.cyrera", System.Text.Encoding.Default)
-            ' With three or fewer lines, nothing is sorted here.
+            ' With three or fewer lines, there is no sort column: column 1 is taken, as for one
+            ' that does not convert. The sort also lays the lines out one below the other.
             If sCustData.Length > 3 Then
                 Try
                     Call DataSortCol(CInt(sCustData(3)), 1)
                 Catch ex As Exception
                     Call DataSortCol(1, 1)
                 End Try
+            Else
+                Call DataSortCol(1, 1)
             End If
         Else
             Call DataSortCol(DataGridView1.Columns(sSortCol).Index, 1)

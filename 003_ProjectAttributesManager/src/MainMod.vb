@@ -115,10 +115,10 @@ Module MainMod
             End If
             'Search for some path used
             Dim sNetManager As String = "off"
-            ' NETMANAGER is read only up to 2020. For later versions sNetManager stays "off", and
-            ' the database is always taken from the Prj folder.
+            ' NETMANAGER is read only up to 2020 (a missing value reads as ""). For later versions
+            ' sNetManager stays "off", and the database is always taken from the Prj folder.
             If CInt(sVersionUsed) <= 2020 Then
-                sNetManager = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software" & sRegPath & "\Nemetschek\Allplan\" & sVersionUsed & ".0\InstallTrace", "NETMANAGER", Nothing).ToString.ToLower
+                sNetManager = (My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software" & sRegPath & "\Nemetschek\Allplan\" & sVersionUsed & ".0\InstallTrace", "NETMANAGER", Nothing) & "").ToLower
             End If
             ' A missing value gives "", which selects the Prj folder under the net drive below.
             Dim sPathPrjU As String = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software" & sRegPath & "\Nemetschek\Allplan\" & sVersionUsed & ".0\InstallRoot\CustomizedPaths", "Prj", "") 'Default 2020 is C:\ProgramData\Nemetschek\Allplan\2020\
