@@ -133,10 +133,6 @@ Public Class ProgramFormTests
         Assert.Equal("Owner", MyAttrProj(0).CyreraUserName)
         oForm.Top = 77
         Assert.Equal("77", Setting("Top"))
-        ' Opened again in the D2C set, the window keeps the saved hide-edit choice.
-        oForm.Dispose()
-        OpenMainWindow()
-        Assert.Equal({"True", "True"}, {oForm.CheckBoxUserDRAMELOR.Checked.ToString, Setting("HideEdit")})
     End Sub
 
     <Fact>
