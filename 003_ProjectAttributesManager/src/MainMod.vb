@@ -223,8 +223,7 @@ Module MainMod
                         ' it is.
                         sActPrjPath = sActPrjPath.Replace(sDriveLetter, sShareName.TrimEnd("\\") & "\")
                     End If
-                    Dim FsoMS2 As Scripting.FileSystemObject = New Scripting.FileSystemObject
-                    Dim pathObj2 As Scripting.Drive = FsoMS.GetDrive(FsoMS2.GetDriveName(sPrjPath))
+                    Dim pathObj2 As Scripting.Drive = FsoMS.GetDrive(FsoMS.GetDriveName(sPrjPath))
                     Dim sShareName2 As String = pathObj2.ShareName
                     If sShareName2 <> "" Then
                         Dim sDriveLetter2 As String = System.IO.Path.GetPathRoot(sPrjPath)
@@ -350,9 +349,7 @@ Module MainMod
     End Sub
 
     Public Sub ChargDataTxt()
-        ' The one-element array is replaced right away by the file contents.
-        Dim tsLines(0) As String
-        tsLines = IO.File.ReadAllLines(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\PAM\PAM_Attr_" & sLang & ".cyrera", System.Text.Encoding.Default)
+        Dim tsLines() As String = IO.File.ReadAllLines(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\PAM\PAM_Attr_" & sLang & ".cyrera", System.Text.Encoding.Default)
         Dim tsNum(tsLines.Length - 1) As String
         Dim tsName(tsLines.Length - 1) As String
         Dim i As Integer

@@ -46,7 +46,7 @@ Module cyreraTools
         Try
             ' Registry keys are named like "2019.0", so "2019" becomes "2019.0".
             sVersion = Val(sVersion).ToString & ".0"
-            Dim sIs64bits As Object = CyreraIs64bits("Allplan\" & sVersion & "\InstallTrace", "Language")
+            Dim sIs64bits As String = CyreraIs64bits("Allplan\" & sVersion & "\InstallTrace", "Language")
             ' The per-user setting wins. The machine install trace is read only when that is
             ' empty.
             CyreraAllplanLang = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Nemetschek\Allplan\" & sVersion & "\Settings", "Language", "")
@@ -138,7 +138,7 @@ Module cyreraTools
             End Try
         End If
     End Function
-    Private Function IsAllplanRunnig() As Boolean
+    Private Function IsAllplanRunning() As Boolean
         Try
             ' Returns True whenever the COM object can be created. Any failure counts as not
             ' running.
@@ -221,22 +221,22 @@ Module cyreraTools
         ' "2011").
         If sVersionUsed < "2011" Then
             If IO.File.Exists(sStdPath.TrimEnd("\"c) & "\attrib.000") Then
-                Dim sAttrD2C As String() = IO.File.ReadAllLines(sStdPath.TrimEnd("\"c) & "\attrib.000")
+                Dim sAttrDef As String() = IO.File.ReadAllLines(sStdPath.TrimEnd("\"c) & "\attrib.000")
                 Dim sAttribIn() As String = IO.File.ReadAllLines(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\PAM\PAM_Attr.cyrera", Text.Encoding.Default)
                 Dim sAttribOut(sAttribIn.Length - 1) As String
                 For j As Integer = 0 To sAttribIn.Length - 1 Step 1
                     ' The first two lines of attrib.000 are skipped.
-                    For i As Integer = 2 To sAttrD2C.Length - 1 Step 1
+                    For i As Integer = 2 To sAttrDef.Length - 1 Step 1
                         ' A non-numeric number prefix throws out of AttribList, because there is
                         ' no Try here.
-                        If CInt(Mid(sAttribIn(j), 1, 4)) = CInt(Mid(sAttrD2C(i), 1, 5)) Then
-                            For k As Integer = 58 To sAttrD2C(i).Length - 1 Step 1
-                                If Mid(sAttrD2C(i), k, 2) = "##" Then
+                        If CInt(Mid(sAttribIn(j), 1, 4)) = CInt(Mid(sAttrDef(i), 1, 5)) Then
+                            For k As Integer = 58 To sAttrDef(i).Length - 1 Step 1
+                                If Mid(sAttrDef(i), k, 2) = "##" Then
                                     ' Keeps the template's first 5 characters (number plus
                                     ' separator) and appends the name, which starts 7 characters
                                     ' after the "##" marker found from position 58. Unmatched
                                     ' template lines stay Nothing and are written as empty lines.
-                                    sAttribOut(j) = Left(sAttribIn(j), 5) & Mid(sAttrD2C(i), k + 7)
+                                    sAttribOut(j) = Left(sAttribIn(j), 5) & Mid(sAttrDef(i), k + 7)
                                     Exit For
                                 End If
                             Next k
@@ -249,8 +249,7 @@ Module cyreraTools
         Else
             ' Uses the first two letters of the language, so "fra" becomes "fr".
             If IO.File.Exists(sEtcPath & "\Xml\AttributeDefinitionCollectionAllplan_" & Mid(sLang, 1, 2) & ".xml") Then
-                Dim sAttrNrName(,) As String = New String(2 - 1, 0) {}
-                sAttrNrName = cyreraTools.CyreraReadXmlAttr(sEtcPath & "\Xml\AttributeDefinitionCollectionAllplan_" & Mid(sLang, 1, 2) & ".xml")
+                Dim sAttrNrName(,) As String = cyreraTools.CyreraReadXmlAttr(sEtcPath & "\Xml\AttributeDefinitionCollectionAllplan_" & Mid(sLang, 1, 2) & ".xml")
                 Dim sAttribIn() As String = IO.File.ReadAllLines(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\PAM\PAM_Attr.cyrera", Text.Encoding.Default)
                 Dim lAttrnr As New List(Of String)
                 Dim sAttribOut(sAttribIn.Length - 1) As String
@@ -276,8 +275,7 @@ Module cyreraTools
                 Next k
                 ' From 2021 on, local definitions are always appended, with no duplicate check.
                 If sVersionUsed >= "2021" Then
-                    Dim sAttrLocal(,) As String = New String(2 - 1, 0) {}
-                    sAttrLocal = cyreraTools.CyreraReadXmlAttr(sStdPath & "\Xml\AttributeDefinitionCollectionLocal_" & Mid(sLang, 1, 2) & ".xml")
+                    Dim sAttrLocal(,) As String = cyreraTools.CyreraReadXmlAttr(sStdPath & "\Xml\AttributeDefinitionCollectionLocal_" & Mid(sLang, 1, 2) & ".xml")
                     For k As Integer = 0 To UBound(sAttrLocal, 2) Step 1
                         ReDim Preserve sAttribOut(sAttribOut.Length)
                         sAttribOut(sAttribOut.Length - 1) = Val(sAttrLocal(0, k)).ToString("0000") & vbTab & sAttrLocal(1, k)
@@ -293,7 +291,7 @@ Module cyreraTools
     Public Function CyreraReadXmlAttr(sFilePath As String)
         ' Layout: row 0 holds the number and row 1 the text, one column per attribute. ReDim
         ' Preserve can grow only the last dimension. With no match, no column is returned.
-        Dim sAttrNrName(,) As String = New String(2 - 1, -1) {}
+        Dim sAttrNrName(,) As String = New String(1, -1) {}
         Try
             Dim xmlDoc As New Xml.XmlDocument()
             Dim xmlAttrNode As XmlNodeList
