@@ -17,13 +17,12 @@ Public Class ClAttrRW
 
 		If File.Exists(sAttribFileName) Then
 			'Check if attributes file exists
-			Dim sPrjPath As String = System.IO.Path.GetPathRoot(sAttribFileName)
-			Dim sPrjPath2 As String = sPrjPath
+			Dim sPathRoot As String = System.IO.Path.GetPathRoot(sAttribFileName)
 			' The path root is doubled before it goes into the connection string, e.g. "C:\"
 			' becomes "C:\\" and "\\srv\share" becomes "\\\\srv\share". Every occurrence of the
 			' root text in the name is replaced, not only the first.
-			sPrjPath2 = sPrjPath.Replace("\\", "\\\\").Replace(":\", ":\\")
-			sAttribFileName = sAttribFileName.Replace(sPrjPath, sPrjPath2)
+			Dim sPathRootDoubled As String = sPathRoot.Replace("\\", "\\\\").Replace(":\", ":\\")
+			sAttribFileName = sAttribFileName.Replace(sPathRoot, sPathRootDoubled)
 
 			Dim MyConn As New SQLiteConnection("Data source = " & sAttribFileName & ";")
 			Dim MyCmd As New SQLiteCommand("select * from ProjectAttributes where projectID=@projectID", MyConn)
@@ -67,10 +66,9 @@ Public Class ClAttrRW
 		Dim tsAttributeValue As String = ""
 		If File.Exists(sAttribFileName) Then
 			'Check if attributes file exists
-			Dim sPrjPath As String = System.IO.Path.GetPathRoot(sAttribFileName)
-			Dim sPrjPath2 As String = sPrjPath
-			sPrjPath2 = sPrjPath.Replace("\\", "\\\\").Replace(":\", ":\\")
-			sAttribFileName = sAttribFileName.Replace(sPrjPath, sPrjPath2)
+			Dim sPathRoot As String = System.IO.Path.GetPathRoot(sAttribFileName)
+			Dim sPathRootDoubled As String = sPathRoot.Replace("\\", "\\\\").Replace(":\", ":\\")
+			sAttribFileName = sAttribFileName.Replace(sPathRoot, sPathRootDoubled)
 
 			Dim MyConn As New SQLiteConnection("Data source = " & sAttribFileName & ";")
 			Dim MyCmd As New SQLiteCommand("select * from ProjectAttributes where attributeID=@attributeID and projectID=@projectID", MyConn)
@@ -131,10 +129,9 @@ Public Class ClAttrRW
 	Public Function CyreraAttrWriteOne(ByVal sAttribFileName As String, ByVal sProjectID As String, ByVal sAttributeID As String, ByVal sAttributeValue As String, ByVal sLang As String, ByVal sPrjPath As String) As String
 		Dim sStatus As String = ""
 		If File.Exists(sAttribFileName) Then
-			Dim sPrjPath1 As String = System.IO.Path.GetPathRoot(sAttribFileName)
-			Dim sPrjPath2 As String = sPrjPath1
-			sPrjPath2 = sPrjPath1.Replace("\\", "\\\\").Replace(":\", ":\\")
-			sAttribFileName = sAttribFileName.Replace(sPrjPath1, sPrjPath2)
+			Dim sPathRoot As String = System.IO.Path.GetPathRoot(sAttribFileName)
+			Dim sPathRootDoubled As String = sPathRoot.Replace("\\", "\\\\").Replace(":\", ":\\")
+			sAttribFileName = sAttribFileName.Replace(sPathRoot, sPathRootDoubled)
 
 			Dim MyConn As New SQLiteConnection("Data source = " & sAttribFileName & ";")
 			Dim MyCmd As New SQLiteCommand("select * from ProjectAttributes where attributeID=@attributeID and projectID=@projectID", MyConn)
@@ -164,9 +161,9 @@ Public Class ClAttrRW
 				' missing or the write failed.
 				sStatus = MyCmd.ExecuteNonQuery().ToString
 			Catch ex As Exception
-				Dim swMks As String = "Error - Value not saved"
-				If sLang = "fra" Then swMks = "Erreur - Valeur non sauvegardée"
-				MsgBox(swMks & vbCrLf & vbCrLf & sAttribFileName & vbCrLf & sAttributeID & " = " & sAttributeValue & vbCrLf & vbCrLf & ex.ToString)
+				Dim sMessage As String = "Error - Value not saved"
+				If sLang = "fra" Then sMessage = "Erreur - Valeur non sauvegardée"
+				MsgBox(sMessage & vbCrLf & vbCrLf & sAttribFileName & vbCrLf & sAttributeID & " = " & sAttributeValue & vbCrLf & vbCrLf & ex.ToString)
 				' A value that the database did not take is not mirrored to PrjAtt.dat either.
 				Return sStatus
 			Finally
@@ -208,10 +205,9 @@ Public Class ClAttrRW
 		Dim sStatus As String = ""
 		Dim MyReader As SQLiteDataReader
 		If File.Exists(sAttribFileName) Then
-			Dim sPrjPath1 As String = System.IO.Path.GetPathRoot(sAttribFileName)
-			Dim sPrjPath2 As String = sPrjPath1
-			sPrjPath2 = sPrjPath1.Replace("\\", "\\\\").Replace(":\", ":\\")
-			sAttribFileName = sAttribFileName.Replace(sPrjPath1, sPrjPath2)
+			Dim sPathRoot As String = System.IO.Path.GetPathRoot(sAttribFileName)
+			Dim sPathRootDoubled As String = sPathRoot.Replace("\\", "\\\\").Replace(":\", ":\\")
+			sAttribFileName = sAttribFileName.Replace(sPathRoot, sPathRootDoubled)
 			Dim sPrjAttFileName As String = sPrjPath.TrimEnd("\") & "\PrjAtt.dat"
 
 			Dim tbPrjAttFileNew As Boolean = False
@@ -265,11 +261,11 @@ Public Class ClAttrRW
 				Next
 				If MyReader IsNot Nothing Then MyReader.Close()
 			Catch ex As Exception
-				Dim swMks As String = "Error - Data not saved"
-				If sLang = "fra" Then swMks = "Erreur - Données non sauvegardées"
+				Dim sMessage As String = "Error - Data not saved"
+				If sLang = "fra" Then sMessage = "Erreur - Données non sauvegardées"
 				' No transaction is used, so rows written before the failing attribute stay saved.
 				' The message names the attribute that was being processed.
-				MsgBox(swMks & vbCrLf & vbCrLf & sAttribFileName & vbCrLf & sAttributeID & " = " & sAttributeValue & vbCrLf & vbCrLf & ex.ToString)
+				MsgBox(sMessage & vbCrLf & vbCrLf & sAttribFileName & vbCrLf & sAttributeID & " = " & sAttributeValue & vbCrLf & vbCrLf & ex.ToString)
 			Finally
 				MyConn.Close()
 				MyConn.Dispose()
@@ -334,10 +330,9 @@ Public Class ClAttrRW
 		Dim sStatus As String = ""
 
 		If File.Exists(sAttribFileName) Then
-			Dim sPrjPath1 As String = System.IO.Path.GetPathRoot(sAttribFileName)
-			Dim sPrjPath2 As String = sPrjPath1
-			sPrjPath2 = sPrjPath1.Replace("\\", "\\\\").Replace(":\", ":\\")
-			sAttribFileName = sAttribFileName.Replace(sPrjPath1, sPrjPath2)
+			Dim sPathRoot As String = System.IO.Path.GetPathRoot(sAttribFileName)
+			Dim sPathRootDoubled As String = sPathRoot.Replace("\\", "\\\\").Replace(":\", ":\\")
+			sAttribFileName = sAttribFileName.Replace(sPathRoot, sPathRootDoubled)
 
 			Dim MyConn As New SQLiteConnection("Data source = " & sAttribFileName & ";")
 			Dim MyCmd As New SQLiteCommand("select * from ProjectMasterAttributes2 where attributeID=@attributeID", MyConn)
