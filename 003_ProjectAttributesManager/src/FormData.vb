@@ -9,13 +9,13 @@ Public Class FormData
     bLoadedEdit = False
     bCheckChanged = False
     If tsCustCheckBox(iTagEdited) = "1" Then
-      CheckBoxCB.checked = True
+      CheckBoxCB.Checked = True
       DataGridView2.Enabled = False
       TextBox1.Enabled = False
       ButtPlus.Enabled = False
       ButtMin.Enabled = False
     Else
-      CheckBoxCB.checked = False
+      CheckBoxCB.Checked = False
       DataGridView2.Enabled = True
       TextBox1.Enabled = True
       ButtPlus.Enabled = True
@@ -111,7 +111,7 @@ Public Class FormData
       'ON SELECTIONNE LA PREMIERE VALEUR DANS DATAGRIDVIEW2
       If DataGridView2.RowCount > 0 Then TextBox1.Text = CStr(DataGridView2.Item(0, DataGridView2.SelectedCells.Item(0).RowIndex).Value)
     End If
-    If DataGridView2.RowCount > 0 And CheckBoxCB.checked = False Then ButtMin.Enabled = True Else ButtMin.Enabled = False
+    If DataGridView2.RowCount > 0 And CheckBoxCB.Checked = False Then ButtMin.Enabled = True Else ButtMin.Enabled = False
     bLoadedEdit = True
     ' Plus stays off after loading until the user types a value that is not in the list.
     ButtPlus.Enabled = False
@@ -195,7 +195,7 @@ Public Class FormData
       For i = 0 To DataGridView2.RowCount - 1
         ' MultiSelect is off, so at most one cell is selected and removed.
         If DataGridView2.Item(0, i).Selected = False Then
-          sRows(i) = CStr(DataGridView2.Item(0, i).Value.ToString.Trim)
+          sRows(i) = DataGridView2.Item(0, i).Value.ToString.Trim
         Else
           sRows(i) = ""
         End If
@@ -204,7 +204,7 @@ Public Class FormData
       For i = 0 To sRows.Length - 1
         If sRows(i).Trim <> "" Then
           DataGridView2.Rows.Add()
-          DataGridView2.Item(0, DataGridView2.RowCount - 1).Value = CStr(sRows(i).Trim)
+          DataGridView2.Item(0, DataGridView2.RowCount - 1).Value = sRows(i).Trim
         End If
       Next
       DataGridView2.Sort(DataGridView2.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
@@ -246,7 +246,7 @@ Public Class FormData
     ' that from counting as a user toggle or writing tsCustCheckBox.
     If bLoadedEdit = True Then
       bCheckChanged = Not bCheckChanged
-      If CheckBoxCB.checked = True Then
+      If CheckBoxCB.Checked = True Then
         DataGridView2.Enabled = False
         TextBox1.Enabled = False
         ButtPlus.Enabled = False
@@ -270,19 +270,19 @@ Public Class FormData
   Private Sub TextBox1_TextChanged(sender As Object, e As EventArgs) Handles TextBox1.TextChanged
     ButtPlus.Enabled = False
     ButtMin.Enabled = False
-    Dim Y As Integer = 0
+    Dim iExist As Integer = 0
     For i As Integer = 0 To DataGridView2.RowCount - 1
       If DataGridView2.Item(0, i).Value.ToString.Trim = TextBox1.Text.Trim Then
         'select
         DataGridView2.Item(0, i).Selected = True
         ButtMin.Enabled = True
-        Y = 1
+        iExist = 1
         Exit For
       End If
     Next
     ' Plus is offered only for text that is not in the list and differs from the last value added.
     ' Blank text is still rejected by ButtPlus_Click.
-    If Y = 0 And sEditNewValue <> TextBox1.Text Then ButtPlus.Enabled = True
+    If iExist = 0 And sEditNewValue <> TextBox1.Text Then ButtPlus.Enabled = True
   End Sub
 
 End Class

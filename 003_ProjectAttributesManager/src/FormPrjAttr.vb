@@ -115,7 +115,6 @@ Public Class FormPrjAttr
         Me.Refresh()
 
         'Check screens
-        Dim myScreens = System.Windows.Forms.Screen.AllScreens.Length
         ' The window counts as visible only if its centre lies strictly inside one screen's
         ' bounds. The centre was taken before PrepaControls changed the width.
         For iLoop = 0 To System.Windows.Forms.Screen.AllScreens.Length - 1
@@ -284,7 +283,6 @@ Public Class FormPrjAttr
         ButtonHelp.Height = ButtonCancel.Height
         ButtonHelp.Top = ButtonCancel.Top
 
-        CheckBoxUserDRAMELOR.Left = 112 * dRatioSize
         CheckBoxUserDRAMELOR.Left = 112 * dRatioSize
         CheckBox1.Left = 465 * dRatioSize
         CheckBox2.Left = CheckBox1.Left
@@ -574,7 +572,7 @@ Public Class FormPrjAttr
 
         Next
 
-        'Wait bar somplete close
+        'Wait bar complete close
         FormWait.PictureBox1.Width = 0
         FormWait.PictureBox1.Refresh()
         Application.DoEvents()
@@ -657,7 +655,6 @@ Public Class FormPrjAttr
         MyTextBoxCustName(iI).BackColor = clBack
         MyLabelAllpAttr(iI).BackColor = clBack
         MyCheckBoxUsed(iI).BackColor = clBack
-        MyTextBoxCustName(iI).BackColor = clBack
         MyComboBoxValue(iI).BackColor = clBack
         MyTextBoxValue(iI).BackColor = clBack
         MyCheckBoxValue(iI).BackColor = clBack
@@ -1240,7 +1237,7 @@ Public Class FormPrjAttr
 
     Private Sub RadioButtonA1_Click(sender As Object, e As EventArgs) Handles RadioButtonA1.Click
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "TextSize", "1")
-        Dim iSizeL As Integer = (910) * 1
+        Dim iSizeL As Integer = 910
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "Left", ((Me.Left + Me.Width / 2) - iSizeL / 2).ToString)
 
         ' iDoLoop 1 tells a close for resizing apart from OK or Cancel.
@@ -1258,7 +1255,7 @@ Public Class FormPrjAttr
 
     Private Sub RadioButtonA2_Click(sender As Object, e As EventArgs) Handles RadioButtonA2.Click
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "TextSize", "2")
-        Dim iSizeL As Integer = (910) * 1.25
+        Dim iSizeL As Integer = 910 * 1.25
         ' Keeps the window centre for the new width. Left 100 and width 910 give 100 + 455 - 1138
         ' / 2 = -14.
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "Left", ((Me.Left + Me.Width / 2) - iSizeL / 2).ToString)
@@ -1277,7 +1274,7 @@ Public Class FormPrjAttr
 
     Private Sub RadioButtonA3_Click(sender As Object, e As EventArgs) Handles RadioButtonA3.Click
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "TextSize", "3")
-        Dim iSizeL As Integer = (910) * 1.5
+        Dim iSizeL As Integer = 910 * 1.5
         CyreraWriteXmlPath(My.Application.Info.DirectoryPath.TrimEnd("\") & "\PAM", "PAM-Data.xml", "Left", ((Me.Left + Me.Width / 2) - iSizeL / 2).ToString)
 
         iDoLoop = 1
