@@ -67,7 +67,7 @@ Public Class ClassCF
         If sLRegLan Is Nothing Then
             sFileLang = "ENG"
         Else
-            sFileLang = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Control Panel\International", "sLanguage", Nothing)
+            sFileLang = sLRegLan
         End If
 
         If Not File.Exists(My.Application.Info.DirectoryPath.TrimEnd("\"c) & "\" & sAppCode & "_" & sFileLang & ".xml") Then
@@ -425,13 +425,13 @@ Public Class ClassCF
 
         Try
 
-            Dim sFolder As New FolderBrowserDialog
-            sFolder.SelectedPath = sInitPath
-            sFolder.Description = sInfo
-            sFolder.ShowNewFolderButton = bNewFoldButt
+            Dim oFolderDialog As New FolderBrowserDialog
+            oFolderDialog.SelectedPath = sInitPath
+            oFolderDialog.Description = sInfo
+            oFolderDialog.ShowNewFolderButton = bNewFoldButt
 
-            If sFolder.ShowDialog = DialogResult.OK Then
-                sRetFolder = sFolder.SelectedPath
+            If oFolderDialog.ShowDialog = DialogResult.OK Then
+                sRetFolder = oFolderDialog.SelectedPath
             Else
                 sRetFolder = "><"
             End If
@@ -654,7 +654,6 @@ Public Class ClassCF
                         Do
                             If Mid(txtLines(i), i1, 1) = ":" Then
                                 sDriveLetter = Mid(txtLines(i), i1 - 1, 2)
-                                sLocName = ""
                                 ' cyreraUNCName can route back into cyreraUNCName2K, so each
                                 ' check may start another cmd process.
                                 sLocName = cyreraUNCName(sDriveLetter, sAppPath)
@@ -742,8 +741,7 @@ Public Class ClassCF
     End Function
 
     Public Function cyreraUsedFont() As String
-        Dim sUsedFont As String = "Arial"
-        Return sUsedFont
+        Return "Arial"
     End Function
 
     ''' <summary>
@@ -1024,7 +1022,7 @@ Public Class ClassCF
     ''' </summary>
     Public Function cyreraChgLine(ByVal sNewLine As String, ByVal iLineLength As Integer, ByVal sCompName As String, ByVal sVersDat As String) As String
 
-        ' CHANGes SEVERAL ELEMENTS OF THE PROG LINE IN DATA.CYRERA
+        ' CHANGES SEVERAL ELEMENTS OF THE PROG LINE IN DATA.CYRERA
 
         Dim sNewData As String = ""
 
